@@ -44,15 +44,10 @@ Public Class ProdutoDAL
     End Sub
 
     Public Function localizarProduto(ByVal codigo As Integer) As List(Of Produto)
-        Dim ctx As New CadastroDataContext()
-        Try
+        Using ctx As New CadastroDataContext()
             ' The result is copied into a list before the context is disposed.
             Return ctx.selecionaProdutoPorID(codigo).ToList()
-        Finally
-            If ctx IsNot Nothing Then
-                ctx.Dispose()
-            End If
-        End Try
+        End Using
     End Function
 
 End Class
